@@ -1265,9 +1265,9 @@ Public Class clsPOOMFunctions
     ''' </summary>
     Public Structure Daily
         Dim PatternDuration As PatternDuration
-        Private Shared _StartTime As Date
+        Private _StartTime As Date
         Private _EndTime As Date
-        Private Shared _StartDate As Date
+        Private _StartDate As Date
         Private _int As Integer
         Public Property StartTime() As Date
             Get
@@ -1755,6 +1755,7 @@ Public Class clsPOOMFunctions
                 App.BusyStatus = CType(drow(16), BusyStatus)
                 App.Sensitivity = CType(drow(17), Sensitivity)
                 App.Save()
+                PO.GetItemFromOid(drow(0), ItemType.olAppointment).Delete()
                 drow(0) = App.Oid
                 Return True
             Else : Return UpdateAppointment(drow)
@@ -2144,6 +2145,7 @@ Public Class clsPOOMFunctions
                 Task.TeamTask = CBool(drow(15))
                 Task.Body = CStr(drow(16))
                 Task.Save()
+                PO.GetItemFromOid(drow(0), ItemType.olTask).Delete()
                 drow(0) = Task.Oid
                 Return True
             Else : Return UpdateTask(drow)
