@@ -31,7 +31,7 @@ Public Class clsDBaseFunctions
             End If
         ElseIf Not open Then 'close connection
             cn.Close()
-            cn = Nothing
+            cn = New InTheHand.Data.Adoce.AdoceConnection
             Return False
         End If
     End Function
