@@ -61,7 +61,7 @@ Public Class clsSystemFunctions
     ''' assembly.
     ''' </summary>
     Public Shared Function AppPath() As String
-        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase.ToString())
+        Return System.IO.Path.GetDirectoryName(New Uri(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase).LocalPath)
     End Function
 
     Public Function GetPlatform() As Platform
