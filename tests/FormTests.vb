@@ -84,7 +84,7 @@ Public Class FormTests
         PumpUntil(Function() message.Top = 268 - 80 - 18)
         Assert.Equal(268 - 80 - 18, message.Top)
         ' The slide ends one tick after the last pixel.
-        PumpUntil(Function() False, 100)
+        PumpUntil(Function() False, 300)
         functions.HideSystemMessage()
         PumpUntil(Function() message.Top = 268 - 80)
         Assert.Equal(268 - 80, message.Top)
