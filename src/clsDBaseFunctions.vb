@@ -53,12 +53,12 @@ Public Class clsDBaseFunctions
                 ' Read successive lines until the end of file
                 line = sr.ReadLine()
                 If Not line Is Nothing Then
-                    line = LTrim(line)
+                    line = line.TrimStart(" "c, ControlChars.Tab)
                     If line = "" Then   '    Nichts weiter machen wenn ...
                     ElseIf line(0) = "#" Then 'der anfang ein Kommentar ist
                     Else
-                        ' LTrim removes only spaces, so a leading control character such as a tab,
-                        ' and any repeats of it, is removed here.
+                        ' Spaces and tabs are already trimmed, so a leading control character other
+                        ' than a tab, and any repeats of it, is removed here.
                         Dim LastChar As Char = line(0)
                         If Char.IsControl(LastChar) Then
                             line = line.TrimStart(LastChar)

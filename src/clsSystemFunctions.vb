@@ -37,7 +37,7 @@ Public Class clsSystemFunctions
     ''' </summary>
     Private swSysMsgVisible As Boolean = False
     ''' <summary>
-    ''' Blend timer steps in the current slide, reset to 0 when a slide ends.
+    ''' Blend timer steps in the current slide, reset to 0 when a slide starts or ends.
     ''' </summary>
     Private ticks As Integer = 0
     Private ShowMsgTicks As Integer = 0
@@ -231,6 +231,7 @@ Public Class clsSystemFunctions
         pnlMessage.Visible = True
         pnlMessage.BringToFront()
         swSysMsgVisible = False
+        ticks = 0
 
         blendTimer.Enabled = True
         ' Taking focus lets pnlMessage_LostFocus hide the panel once the user moves elsewhere.
@@ -250,6 +251,7 @@ Public Class clsSystemFunctions
                 ticks = 0
                 pnlMessage.Visible = True
                 swSysMsgVisible = True
+                ShowMsgTicks = 0
                 ShowMsgTimer.Enabled = True
             Else
                 pnlMessage.Top = pnlMessage.Top - 1

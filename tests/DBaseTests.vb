@@ -57,4 +57,18 @@ Public Class DBaseTests
         Assert.Equal({"CREATE TABLE contacts (id INT,name NVARCHAR(50));", "INSERT INTO contacts VALUES (1, 'Anna');"},
                      DB.ReadSQLFile(script).Cast(Of String)())
     End Sub
+
+    <Fact>
+    Public Sub ReadSQLFileSkipsTabIndentedBlankAndCommentLines()
+        Dim script = IO.Path.Combine(Folder, "notes.sql")
+        IO.File.WriteAllLines(script, {
+            "CREATE TABLE notes (",
+            vbTab & "# the key",
+            vbTab & "id INT,",
+            vbTab,
+            vbTab & "text NTEXT);",
+            "SELECT * FROM notes;"})
+        Assert.Equal({"CREATE TABLE notes (id INT,text NTEXT);", "SELECT * FROM notes;"},
+                     DB.ReadSQLFile(script).Cast(Of String)())
+    End Sub
 End Class

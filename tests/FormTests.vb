@@ -91,6 +91,19 @@ Public Class FormTests
     End Sub
 
     <Fact>
+    Public Sub SystemMessageShownDuringASlideSlidesTheFullHeight()
+        Show()
+        Dim functions As New clsSystemFunctions(Screen, True)
+        Dim message = Screen.Controls.OfType(Of Panel)().Single()
+        functions.ShowSystemMessage(Images(), "Working", 1)
+        PumpUntil(Function() False, 250)
+        functions.ShowSystemMessage(Images(), "Saved", 2)
+        PumpUntil(Function() message.Top = 268 - 18)
+        PumpUntil(Function() False, 300)
+        Assert.Equal(268 - 18, message.Top)
+    End Sub
+
+    <Fact>
     Public Sub SystemMessageIsRedWithASoundForStatusZeroAndGreenForTwo()
         Show()
         Dim functions As New clsSystemFunctions(Screen, True)
