@@ -37,7 +37,7 @@ Public Class clsSystemFunctions
     ''' </summary>
     Private swSysMsgVisible As Boolean = False
     ''' <summary>
-    ''' Blend timer steps in the current slide, reset to 0 when a slide starts or ends.
+    ''' Blend timer steps in the current slide, reset to 0 when a slide ends.
     ''' </summary>
     Private ticks As Integer = 0
     Private ShowMsgTicks As Integer = 0
