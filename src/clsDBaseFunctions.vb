@@ -38,7 +38,8 @@ Public Class clsDBaseFunctions
 
     ''' <summary>
     ''' Skips blank lines and lines starting with "#". Lines are joined with no separator until one
-    ''' ends in ";", so "CREATE TABLE t (" and "a INT);" become one entry "CREATE TABLE t (a INT);".
+    ''' ends in ";" (trailing blanks aside), so "CREATE TABLE t (" and "a INT);" become one entry
+    ''' "CREATE TABLE t (a INT);".
     ''' </summary>
     Public Function ReadSQLFile(ByVal SQLFilePath As String) As ArrayList
         ' Create a reader that can read from the file
@@ -63,7 +64,7 @@ Public Class clsDBaseFunctions
                         If Char.IsControl(LastChar) Then
                             line = line.TrimStart(LastChar)
                         End If
-                        If line(line.Length - 1) <> ";" Then
+                        If Not line.TrimEnd().EndsWith(";") Then
                             ListString = ListString + line
                         Else
                             ListString = ListString + line
@@ -77,6 +78,9 @@ Public Class clsDBaseFunctions
             Return ListBuiltString
 
         Catch Ex As Exception
+            Throw
+        Finally
+            sr.Close()
         End Try
     End Function
 #End Region

@@ -12,7 +12,7 @@ Imports InTheHand.PocketOutlook
 Public Class clsPOOMFunctions
     ''' <summary>
     ''' A single OutlookApplication shared by every instance and by all Shared methods of this
-    ''' class.
+    ''' class. Dispose lets it go and puts a new one in its place.
     ''' </summary>
     Public Shared PO As OutlookApplication = New OutlookApplication
     ''' <summary>
@@ -965,8 +965,9 @@ Public Class clsPOOMFunctions
             Dim PropertyArray() As PropertyInfo
             PropertyArray = CON.GetType.GetProperties
             Dim i As Integer
-            ' Starts at 1 because cell 0 is the Oid, which is filled in after Save.
-            For i = 1 To PropertyArray.GetLength(0) - 1
+            ' Starts at 1 because cell 0 is the Oid, which is filled in after Save. Stops one short
+            ' of the last property, Application, as UpdateContact does.
+            For i = 1 To PropertyArray.GetLength(0) - 2
                 ' DBNull cells are skipped, so the new contact keeps its own value for those
                 ' properties.
                 If Not TypeOf drow(i) Is DBNull Then
@@ -2416,6 +2417,7 @@ Public Class clsPOOMFunctions
     End Function
     Public Sub Dispose()
         Me.PO.Dispose()
+        PO = New OutlookApplication
         MyBase.Finalize()
     End Sub
 End Class

@@ -113,9 +113,9 @@ Public Class clsSystemFunctions
                 Index = ArrList.IndexOf(parent.Controls(parent.Controls.IndexOf(CType(sender, Control))))
                 Select Case Key
                     Case Keys.Up
-                        IIf(Index = 0, CType(ArrList(ArrList.Count - 1), Control).Focus(), CType(ArrList(Index - 1), Control).Focus())
+                        CType(ArrList(IIf(Index = 0, ArrList.Count - 1, Index - 1)), Control).Focus()
                     Case Keys.Down
-                        IIf(Index = ArrList.Count - 1, CType(ArrList(0), Control).Focus(), CType(ArrList(Index + 1), Control).Focus())
+                        CType(ArrList(IIf(Index = ArrList.Count - 1, 0, Index + 1)), Control).Focus()
                 End Select
             Catch
             End Try
@@ -232,6 +232,7 @@ Public Class clsSystemFunctions
         pnlMessage.BringToFront()
         swSysMsgVisible = False
         ticks = 0
+        ShowMsgTimer.Enabled = False
 
         blendTimer.Enabled = True
         ' Taking focus lets pnlMessage_LostFocus hide the panel once the user moves elsewhere.
@@ -329,10 +330,10 @@ Public Class clsSystemFunctions
                 If ActiveCtrl IsNot Nothing Then
                     ' This is the control's bottom edge as seen from outside the scrolled panel.
                     ' Above the top it scrolls up, below the bar it scrolls down, each with a
-                    ' 5-pixel margin.
+                    ' 5-pixel margin, but never up past the top.
                     Dim RealPosY = ActiveCtrl.Bounds.Bottom + ActivePanel.Top
                     If RealPosY < ActiveCtrl.Height Then
-                        VScrollBar.Value = ScrollValue + (RealPosY - ActiveCtrl.Height) - 5
+                        VScrollBar.Value = Math.Max(0, ScrollValue + (RealPosY - ActiveCtrl.Height) - 5)
                     ElseIf RealPosY > VScrollBar.Bounds.Bottom Then
                         VScrollBar.Value = ScrollValue + (RealPosY - VScrollBar.Bounds.Bottom) + 5
                     Else
@@ -402,6 +403,9 @@ Public Class clsSystemFunctions
         ' will be shown through the transparency.
         Dim r As New Rectangle(0, 0, bmp.Width, bmp.Height)
         myg.DrawImage(bmp, r, 0, 0, bmp.Width, bmp.Height, GraphicsUnit.Pixel, ia)
+        ia.Dispose()
+        sb.Dispose()
+        myg.Dispose()
 
         Return newBmp
     End Function

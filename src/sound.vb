@@ -9,6 +9,6 @@ Public Class Sound
     ''' </summary>
     ''' <param name="strFileName">Sound file to play </param>
     Public Sub Play(ByVal strFileName As String)
-        Helpers.PlaySound(strFileName, System.IntPtr.Zero, PlaySoundFlags.SND_FILENAME)
+        Helpers.PlaySound(strFileName & ControlChars.NullChar, System.IntPtr.Zero, PlaySoundFlags.SND_FILENAME)
     End Sub
 End Class

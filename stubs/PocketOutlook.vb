@@ -72,9 +72,9 @@ Namespace InTheHand.PocketOutlook
             End Get
         End Property
 
-        ''' <summary>Ends the session: the items kept in memory are let go.</summary>
+        ''' <summary>Ends the session: the items kept in memory are let go, and it can be used no more.</summary>
         Public Sub Dispose() Implements IDisposable.Dispose
-            Saved.Clear()
+            Saved = Nothing
         End Sub
     End Class
 

@@ -53,8 +53,11 @@ Public Class DBaseTests
             vbTab & vbTab & "name NVARCHAR(50));",
             "   # indented comment",
             "   ",
-            "INSERT INTO contacts VALUES (1, 'Anna');"})
-        Assert.Equal({"CREATE TABLE contacts (id INT,name NVARCHAR(50));", "INSERT INTO contacts VALUES (1, 'Anna');"},
+            "INSERT INTO contacts VALUES (1, 'Anna');",
+            "DELETE FROM contacts;  ",
+            "DROP TABLE contacts;"})
+        Assert.Equal({"CREATE TABLE contacts (id INT,name NVARCHAR(50));", "INSERT INTO contacts VALUES (1, 'Anna');",
+                      "DELETE FROM contacts;  ", "DROP TABLE contacts;"},
                      DB.ReadSQLFile(script).Cast(Of String)())
     End Sub
 

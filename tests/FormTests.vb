@@ -126,6 +126,11 @@ Public Class FormTests
         Assert.Equal({268, 144, True}, {bar.Height, bar.Maximum, bar.Visible})
         functions.InitScrollbar(bar, page, field)
         Assert.Equal(field.Bounds.Bottom - 268 + 5, bar.Value)
+        Dim first As New TextBox With {.Height = 20}
+        page.Controls.Add(first)
+        page.Top = -bar.Value
+        functions.InitScrollbar(bar, page, first)
+        Assert.Equal(0, bar.Value)
         page.Height = 200
         page.Top = -20
         functions.InitScrollbar(bar, page, Nothing)

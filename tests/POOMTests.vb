@@ -231,6 +231,7 @@ Public Class POOMTests
             Poom.CreateItem(ContactRow("Gone"))
             Poom.Dispose()
             Assert.Equal(0, Poom.LoadItems(clsPOOMFunctions.Type.CONTACT, True).Rows.Count)
+            Assert.True(New clsPOOMFunctions().CreateItem(ContactRow("Later")))
         Finally
             clsPOOMFunctions.PO = sharedApplication
         End Try
@@ -376,9 +377,6 @@ Public Class POOMTests
         Dim task = TaskRow("Bad")
         task(fldTask.DUEDATE) = DBNull.Value
         Assert.False(clsPOOMFunctions.CreateTask(task))
-        Dim contact = ContactRow("Bad")
-        contact(fldCont.Application) = New OutlookApplication
-        Assert.False(Poom.CreateItem(contact))
     End Sub
 
     <Fact>
