@@ -60,9 +60,9 @@ Public Class clsDBaseFunctions
                     Else
                         ' Spaces and tabs are already trimmed, so a leading control character other
                         ' than a tab, and any repeats of it, is removed here.
-                        Dim LastChar As Char = line(0)
-                        If Char.IsControl(LastChar) Then
-                            line = line.TrimStart(LastChar)
+                        Dim FirstChar As Char = line(0)
+                        If Char.IsControl(FirstChar) Then
+                            line = line.TrimStart(FirstChar)
                         End If
                         If Not line.TrimEnd().EndsWith(";") Then
                             ListString = ListString + line
@@ -77,8 +77,6 @@ Public Class clsDBaseFunctions
 
             Return ListBuiltString
 
-        Catch Ex As Exception
-            Throw
         Finally
             sr.Close()
         End Try
