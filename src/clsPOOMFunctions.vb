@@ -43,11 +43,7 @@ Public Class clsPOOMFunctions
                 ' cells by the same index, so columns and values line up.
                 PropertyList = con.GetType.GetProperties
                 Dim i As Integer
-                i = PropertyList.GetLength(0)
-                ' The To bound is evaluated once, before i is reset to 0, so it uses the property
-                ' count just stored in i. For example, with 53 properties the bound is fixed at
-                ' 52, i restarts at 0, and every property gets a column.
-                For i = 0 To i - 1
+                For i = 0 To PropertyList.GetLength(0) - 1
                     column = table.Columns.Add
                     column.ColumnName = PropertyList(i).Name
                     column.DataType = PropertyList(i).PropertyType
@@ -64,10 +60,7 @@ Public Class clsPOOMFunctions
                 Dim PropertyList() As PropertyInfo
                 PropertyList = con.GetType.GetProperties
                 Dim i As Integer
-                i = PropertyList.GetLength(0)
-                ' The bound is taken from i before i restarts at 0, so the loop covers every
-                ' property once.
-                For i = 0 To i - 1
+                For i = 0 To PropertyList.GetLength(0) - 1
                     column = table.Columns.Add
                     column.ColumnName = PropertyList(i).Name
                     column.DataType = PropertyList(i).PropertyType
@@ -84,10 +77,7 @@ Public Class clsPOOMFunctions
                 Dim PropertyList() As PropertyInfo
                 PropertyList = con.GetType.GetProperties
                 Dim i As Integer
-                i = PropertyList.GetLength(0)
-                ' The bound is taken from i before i restarts at 0, so the loop covers every
-                ' property once.
-                For i = 0 To i - 1
+                For i = 0 To PropertyList.GetLength(0) - 1
                     column = table.Columns.Add
                     column.ColumnName = PropertyList(i).Name
                     column.DataType = PropertyList(i).PropertyType
