@@ -2192,19 +2192,16 @@ Public Class clsPOOMFunctions
             ' the last property; in fldCont order that last position is Application.
             For i = 1 To PropertyArray.GetLength(0) - 2
                 If Not TypeOf drow(i) Is DBNull Then
-                    ' In fldCont order, 43 is BIRTHDAY and 44 is ANNIVERSARY. These two cells are
-                    ' written back only when they hold a real date.
-                    If i = 43 Or i = 44 Then
+                    ' These two cells are written back only when they hold a real date.
+                    If i = fldCont.BIRTHDAY Or i = fldCont.ANNIVERSARY Then
                         ' This text is the earliest possible Date printed day first. A cell equal
                         ' to it counts as an unset date, and the contact's stored value is left as
                         ' it is.
                         If Not drow(i) = "01.01.0001 00:00:00" Then
                             PropertyArray(i).SetValue(CON, drow(i), Nothing)
                         End If
-                    ElseIf i = 48 Then
-                        Dim BodyInke() As Byte
-                        BodyInke = CType(drow(i), Byte())
-                        If Not BodyInke.Length = 0 Then
+                    ElseIf i = fldCont.BODYINK Then
+                        If Not CType(drow(i), Byte()).Length = 0 Then
                             PropertyArray(i).SetValue(CON, drow(i), Nothing)
                         End If
                     Else : PropertyArray(i).SetValue(CON, drow(i), Nothing)
