@@ -2363,7 +2363,7 @@ Public Class clsPOOMFunctions
     ''' </summary>
     Public Function LoadOneItem(ByVal [type] As Type, ByVal OID As Integer) _
     As DataRow
-        Dim TempTable As DataRow = Me.GenerateDatarow(type)
+        Dim TempRow As DataRow = Me.GenerateDatarow(type)
         Select Case type
             Case clsPOOMFunctions.Type.CONTACT
                 Dim CON As Contact
@@ -2375,9 +2375,9 @@ Public Class clsPOOMFunctions
                 ' property list stays valid because both have the same type.
                 CON = PO.GetItemFromOid(OID, ItemType.olContact)
                 For i = 0 To PropertyList.GetLength(0) - 1
-                    TempTable(i) = PropertyList(i).GetValue(CON, Nothing)
+                    TempRow(i) = PropertyList(i).GetValue(CON, Nothing)
                 Next
-                Return TempTable
+                Return TempRow
             Case clsPOOMFunctions.Type.APPOINTMENT
                 Dim APP As Appointment
                 APP = PO.CreateAppointment()
@@ -2386,9 +2386,9 @@ Public Class clsPOOMFunctions
                 Dim i As Integer
                 APP = PO.GetItemFromOid(OID, ItemType.olAppointment)
                 For i = 0 To PropertyList.GetLength(0) - 1
-                    TempTable(i) = PropertyList(i).GetValue(APP, Nothing)
+                    TempRow(i) = PropertyList(i).GetValue(APP, Nothing)
                 Next
-                Return TempTable
+                Return TempRow
             Case clsPOOMFunctions.Type.TASK
                 Dim TASK As Task
                 TASK = PO.CreateTask()
@@ -2397,9 +2397,9 @@ Public Class clsPOOMFunctions
                 Dim i As Integer
                 TASK = PO.GetItemFromOid(OID, ItemType.olTask)
                 For i = 0 To PropertyList.GetLength(0) - 1
-                    TempTable(i) = PropertyList(i).GetValue(TASK, Nothing)
+                    TempRow(i) = PropertyList(i).GetValue(TASK, Nothing)
                 Next
-                Return TempTable
+                Return TempRow
         End Select
     End Function
     Public Sub Dispose()
