@@ -1258,8 +1258,8 @@ Public Class clsPOOMFunctions
         Dim PatternDuration As PatternDuration
         Private _StartTime As Date
         Private _EndTime As Date
-        Private _StartDate As Date
-        Private _int As Integer
+        Private _PatternStartDate As Date
+        Private _Interval As Integer
         Public Property StartTime() As Date
             Get
                 Return _StartTime
@@ -1278,18 +1278,18 @@ Public Class clsPOOMFunctions
         End Property
         Public Property PatternStartDate() As Date
             Get
-                Return _StartDate
+                Return _PatternStartDate
             End Get
             Set(ByVal Value As Date)
-                _StartDate = Value
+                _PatternStartDate = Value
             End Set
         End Property
         Public Property Interval() As Integer
             Get
-                Return _int
+                Return _Interval
             End Get
             Set(ByVal Value As Integer)
-                _int = Value
+                _Interval = Value
             End Set
         End Property
     End Structure
