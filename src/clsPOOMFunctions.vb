@@ -47,7 +47,7 @@ Public Class clsPOOMFunctions
                     column = table.Columns.Add
                     column.ColumnName = PropertyList(i).Name
                     column.DataType = PropertyList(i).PropertyType
-                    column.Caption = PropertyList(i).Name()
+                    column.Caption = PropertyList(i).Name
                     column = Nothing
                 Next
                 Return table
@@ -64,7 +64,7 @@ Public Class clsPOOMFunctions
                     column = table.Columns.Add
                     column.ColumnName = PropertyList(i).Name
                     column.DataType = PropertyList(i).PropertyType
-                    column.Caption = PropertyList(i).Name()
+                    column.Caption = PropertyList(i).Name
                     column = Nothing
                 Next
                 Return table
@@ -81,7 +81,7 @@ Public Class clsPOOMFunctions
                     column = table.Columns.Add
                     column.ColumnName = PropertyList(i).Name
                     column.DataType = PropertyList(i).PropertyType
-                    column.Caption = PropertyList(i).Name()
+                    column.Caption = PropertyList(i).Name
                     column = Nothing
                 Next
                 Return table
@@ -1577,7 +1577,7 @@ Public Class clsPOOMFunctions
         Try
             Dim App As Appointment
             App = PO.GetItemFromOid(drow(0), ItemType.olAppointment)
-            App.Subject() = CStr(drow(1))
+            App.Subject = CStr(drow(1))
             App.Location = CStr(drow(2))
             If drow(6) = False Then
                 App.Start = CDate(drow(3))
@@ -2403,7 +2403,7 @@ Public Class clsPOOMFunctions
         End Select
     End Function
     Public Sub Dispose()
-        Me.PO.Dispose()
+        PO.Dispose()
         PO = New OutlookApplication
         MyBase.Finalize()
     End Sub
