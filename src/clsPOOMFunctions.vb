@@ -161,19 +161,19 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ' Cell 15 must hold a RecipientCollection object, not text.
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ' The item's list is cleared first so it ends up holding exactly the recipients of
                 ' cell 15, with no leftovers or duplicates.
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
+                For Each SourceReci In ReciS
                     ' Add takes only the name. The address is copied onto the returned recipient
                     ' afterwards.
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             ' Cell 16 holds a BusyStatus number from 0 (uFREE) to 3 (uOUTOFOFFICE). Cell 17 holds
@@ -240,14 +240,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -309,14 +309,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -380,14 +380,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -450,14 +450,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -520,14 +520,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -575,14 +575,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1345,14 +1345,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1413,14 +1413,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1481,14 +1481,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1550,14 +1550,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1617,14 +1617,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1685,14 +1685,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1733,14 +1733,14 @@ Public Class clsPOOMFunctions
                 If drow(14) = MeetingStatus.uMEETING Then
                     Dim ReciS As RecipientCollection
                     Dim ReciA As RecipientCollection
-                    Dim tempReci1 As Recipient
-                    Dim tempReci2 As Recipient
+                    Dim AddedReci As Recipient
+                    Dim SourceReci As Recipient
                     ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                     ReciA = App.Recipients
                     ReciA.Clear()
-                    For Each tempReci2 In ReciS
-                        tempReci1 = ReciA.Add(tempReci2.Name)
-                        tempReci1.Address = tempReci2.Address
+                    For Each SourceReci In ReciS
+                        AddedReci = ReciA.Add(SourceReci.Name)
+                        AddedReci.Address = SourceReci.Address
                     Next
                 End If
                 App.BusyStatus = CType(drow(16), BusyStatus)
@@ -1790,14 +1790,14 @@ Public Class clsPOOMFunctions
             If drow(14) = MeetingStatus.uMEETING Then
                 Dim ReciS As RecipientCollection
                 Dim ReciA As RecipientCollection
-                Dim tempReci1 As Recipient
-                Dim tempReci2 As Recipient
+                Dim AddedReci As Recipient
+                Dim SourceReci As Recipient
                 ReciS = CType(drow(15), PocketOutlook.RecipientCollection)
                 ReciA = App.Recipients
                 ReciA.Clear()
-                For Each tempReci2 In ReciS
-                    tempReci1 = ReciA.Add(tempReci2.Name)
-                    tempReci1.Address = tempReci2.Address
+                For Each SourceReci In ReciS
+                    AddedReci = ReciA.Add(SourceReci.Name)
+                    AddedReci.Address = SourceReci.Address
                 Next
             End If
             App.BusyStatus = CType(drow(16), BusyStatus)
