@@ -214,12 +214,8 @@ Public Class clsSystemFunctions
                 pnlMessage.BackColor = Color.Green
         End Select
 
-        Dim ptLocation As Point
-        ptLocation.X = 0
-        ptLocation.Y = 0
-
         lblMessage.Text = Message
-        pnlMessage.Location = ptLocation
+        pnlMessage.Location = New Point(0, 0)
         ' Leaves out a visible VScrollBar, and the label takes what is left after the 16-pixel
         ' icon.
         pnlMessage.Width = GetVisibleWidth()
